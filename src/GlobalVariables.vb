@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Shared state and option structures read and written across the program.
 ''' </summary>
-Module GlobalVariables
+Public Module GlobalVariables
     Public orig_srcImage As Bitmap
     Public srcImage As Bitmap
     Public cropRect As Rectangle

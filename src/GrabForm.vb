@@ -142,6 +142,125 @@ Public Class GrabForm
         End If
     End Function
 
+    ''' <summary>
+    ''' Finds the grid in the monochrome picture and shows its cells and sign areas in the picture
+    ''' panel, offset by the selection that image was cut from. With performOCR it also reads each
+    ''' cell and, in the Futoshiki modes, each sign between neighbouring cells, and returns one
+    ''' line per row; between two rows of a Futoshiki a line holds the vertical signs.
+    ''' </summary>
+    Private Function doOCRImage(ByVal image As Bitmap, ByVal performOCR As Boolean) As String
+        Dim CL(), CR(), CT(), CB() As Integer
+        Dim maxRow, maxCol As Integer
+        Dim offset As Point = srcPicture.SelectRectangle.Location
+        Dim lines As New List(Of String)
+        Dim digits, signs As String
+        Dim useGaps As Boolean
+
+        extractMonochrome(image)
+        removeDiagonals(monoBitmap)
+        findGrid(monoBitmap, CL, CR, CT, CB, maxRow, maxCol)
+        If useFutoshikiCheck = 1 Then
+            useGaps = anyGaps(CT, CB, CR, CL, maxRow, maxCol)
+        End If
+
+        srcPicture.clearCells()
+        srcPicture.clearFutoShiki()
+        For row = 1 To maxRow
+            For col = 1 To maxCol
+                Dim cell As New Rectangle(CL(col), CT(row), CR(col) - CL(col), CB(row) - CT(row))
+                srcPicture.addCell(New Rectangle(cell.X + offset.X, cell.Y + offset.Y, cell.Width, cell.Height))
+                If col < maxCol Then
+                    addSignArea(signArea(OrientationType.Horizontal, row, col, CL, CR, CT, CB, useGaps), offset)
+                End If
+                If row < maxRow Then
+                    addSignArea(signArea(OrientationType.Vertical, row, col, CL, CR, CT, CB, useGaps), offset)
+                End If
+            Next
+        Next
+        srcPicture.Invalidate()
+        If Not performOCR Then
+            Return ""
+        End If
+
+        interpretedGlyphs = New List(Of interpretedGlyphStructure)
+        For row = 1 To maxRow
+            digits = ""
+            signs = ""
+            For col = 1 To maxCol
+                Dim cell As New Rectangle(CL(col), CT(row), CR(col) - CL(col), CB(row) - CT(row))
+                cell.Inflate(-cell.Width * useCellBorder \ 100, -cell.Height * useCellBorder \ 100)
+                digits += doSimpleOCR(monoBitmap, cell, row, col)
+                If useFutoshikiCheck <> 0 AndAlso col < maxCol Then
+                    digits += readSign(signArea(OrientationType.Horizontal, row, col, CL, CR, CT, CB, useGaps), OrientationType.Horizontal)
+                End If
+                If useFutoshikiCheck <> 0 AndAlso row < maxRow Then
+                    signs += readSign(signArea(OrientationType.Vertical, row, col, CL, CR, CT, CB, useGaps), OrientationType.Vertical)
+                    If col < maxCol Then
+                        signs += " "
+                    End If
+                End If
+            Next
+            lines.Add(digits)
+            If signs <> "" Then
+                lines.Add(signs)
+            End If
+        Next
+        Return String.Join(vbCrLf, lines)
+    End Function
+
+    ''' <summary>
+    ''' The area between the cell at (row, col) and its neighbour to the right (Horizontal) or
+    ''' below (Vertical): in mode 1 the gap between the boxes, when the boxes stand apart; in mode
+    ''' 2 a band of useFutoshikiTolerance pixels on each side of the shared line, along the cell
+    ''' interior. Empty when there is no such area.
+    ''' </summary>
+    Private Function signArea(ByVal orientation As OrientationType, ByVal row As Integer, ByVal col As Integer, ByVal CL() As Integer, ByVal CR() As Integer, ByVal CT() As Integer, ByVal CB() As Integer, ByVal useGaps As Boolean) As Rectangle
+        Dim inset As Integer
+        If useFutoshikiCheck = 1 AndAlso useGaps Then
+            If orientation = OrientationType.Horizontal Then
+                Return New Rectangle(CR(col), CT(row), CL(col + 1) - CR(col), CB(row) - CT(row))
+            Else
+                Return New Rectangle(CL(col), CB(row), CR(col) - CL(col), CT(row + 1) - CB(row))
+            End If
+        ElseIf useFutoshikiCheck = 2 Then
+            If orientation = OrientationType.Horizontal Then
+                inset = (CB(row) - CT(row)) * useCellBorder \ 100
+                Return New Rectangle(CL(col + 1) - useFutoshikiTolerance, CT(row) + inset, useFutoshikiTolerance * 2, CB(row) - CT(row) - inset * 2)
+            Else
+                inset = (CR(col) - CL(col)) * useCellBorder \ 100
+                Return New Rectangle(CL(col) + inset, CT(row + 1) - useFutoshikiTolerance, CR(col) - CL(col) - inset * 2, useFutoshikiTolerance * 2)
+            End If
+        End If
+        Return Rectangle.Empty
+    End Function
+
+    Private Sub addSignArea(ByVal area As Rectangle, ByVal offset As Point)
+        If area.Width > 0 AndAlso area.Height > 0 Then
+            srcPicture.addFutoShiki(New Rectangle(area.X + offset.X, area.Y + offset.Y, area.Width, area.Height))
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Reads the sign in the area cut out of the monochrome picture; useEmptyFutoshiki when none
+    ''' is found.
+    ''' </summary>
+    Private Function readSign(ByVal area As Rectangle, ByVal orientation As OrientationType) As String
+        Dim sign As String = ""
+        area.Intersect(New Rectangle(0, 0, monoBitmap.Width, monoBitmap.Height))
+        If area.Width > 1 AndAlso area.Height > 1 Then
+            Dim signBitmap As Bitmap = monoBitmap.Clone(area, PixelFormat.Format24bppRgb)
+            If orientation = OrientationType.Horizontal Then
+                sign = FindGTLTHorizontal(signBitmap)
+            Else
+                sign = FindGTLTVertical(signBitmap)
+            End If
+        End If
+        If sign = "" Then
+            Return useEmptyFutoshiki
+        End If
+        Return sign
+    End Function
+
     Private Sub srcDoubleClicked() Handles srcPicture.DoubleClicked
         doCrop()
     End Sub

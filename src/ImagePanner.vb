@@ -73,15 +73,44 @@ Partial Public Class ImagePanner
 
 #Region "Properties"
 
+    Public Sub New()
+        InitializeComponent()
+        m_cellRectangles = New List(Of Rectangle)
+        m_futoRectangles = New List(Of Rectangle)
+        m_selectPenSize = 1
+        m_selectDashStyle = DashStyle.Dash
+        m_selectPenColor = Color.Red
+        m_cellPenSize = 1
+        m_cellDashStyle = DashStyle.Solid
+        m_cellPenColor = Color.Blue
+        m_futoPenSize = 1
+        m_futoDashStyle = DashStyle.Dot
+        m_futoPenColor = Color.Green
+        m_SelectMouseButton = MouseButtons.Left
+        m_ScrollMouseButton = MouseButtons.Right
+    End Sub
+
     'Below is a property to replace the BackgroundImage as
     'this will be used for initialimage, rather than
     'backgroundimage. It also allows a neat way to 
     'access InitialImage created by a third-party control
 
-    Public ReadOnly Property Image() As Image
+    ''' <summary>
+    ''' Setting a picture drops the old selection, shows the picture from its top-left corner and
+    ''' repaints.
+    ''' </summary>
+    Public Property Image() As Image
         Get
             Return m_OriginalImage
         End Get
+        Set(ByVal Value As Image)
+            m_OriginalImage = Value
+            m_selectRectangle = Rectangle.Empty
+            m_Origin = New Point(0, 0)
+            m_panned = False
+            setDrawingSize()
+            Me.Invalidate()
+        End Set
     End Property
 
     ''' <summary>
@@ -200,10 +229,14 @@ Partial Public Class ImagePanner
     ''' <summary>
     ''' Rectangle is a structure, so callers get a copy; changing it does not move the selection.
     ''' </summary>
-    Public ReadOnly Property SelectRectangle() As Rectangle
+    Public Property SelectRectangle() As Rectangle
         Get
             Return m_selectRectangle
         End Get
+        Set(ByVal value As Rectangle)
+            m_selectRectangle = value
+            Me.Invalidate()
+        End Set
     End Property
 
     Public Property allowSelect() As Boolean
@@ -305,14 +338,14 @@ Partial Public Class ImagePanner
 #End Region
 
 #Region "Mouse event handlers"
-    Private Sub ImagePanner_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ImagePanner_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDoubleClick
         RaiseEvent DoubleClicked()
     End Sub
 
     ''' <summary>
     ''' With no image this returns early and leaves the cursor as it is.
     ''' </summary>
-    Private Sub ImageViewer_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ImageViewer_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         '
         ' Used to determine the end of clipping. Detects
         ' when the user moves the mouse up
@@ -325,6 +358,112 @@ Partial Public Class ImagePanner
     End Sub
 
     Private EndPoint As Point
+
+    ''' <summary>
+    ''' The select button starts a selection at the picture point under the mouse; the scroll
+    ''' button starts a pan. The second press of a double-click keeps the selection for the crop.
+    ''' </summary>
+    Private Sub ImagePanner_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+        If m_OriginalImage Is Nothing OrElse e.Clicks > 1 Then Exit Sub
+        setMousePos(e.X, e.Y)
+        EndPoint = e.Location
+        If e.Button = m_SelectMouseButton AndAlso m_allowselect Then
+            m_selectStart = m_MousePos
+            CheckSelectBounds(m_selectStart)
+            m_selectRectangle = Rectangle.Empty
+            Me.Cursor = Cursors.Cross
+            Me.Invalidate()
+        ElseIf e.Button = m_ScrollMouseButton Then
+            m_StartPoint = e.Location
+            Me.Cursor = Cursors.SizeAll
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Carries on the drag that MouseDown started, until MouseUp clears EndPoint.
+    ''' </summary>
+    Private Sub ImagePanner_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
+        setMousePos(e.X, e.Y)
+        If m_OriginalImage Is Nothing OrElse EndPoint = Nothing Then Exit Sub
+        EndPoint = e.Location
+        If e.Button = m_SelectMouseButton AndAlso m_allowselect Then
+            Dim selectEnd As Point = m_MousePos
+            CheckSelectBounds(selectEnd)
+            m_selectwidth = Math.Abs(selectEnd.X - m_selectStart.X)
+            m_selectheight = Math.Abs(selectEnd.Y - m_selectStart.Y)
+            m_selectRectangle = New Rectangle(Math.Min(selectEnd.X, m_selectStart.X), Math.Min(selectEnd.Y, m_selectStart.Y), m_selectwidth, m_selectheight)
+            Me.Invalidate()
+        ElseIf e.Button = m_ScrollMouseButton Then
+            ' The picture follows the mouse, so the origin moves the other way.
+            Dim newOrigin As New Point(m_Origin.X + m_StartPoint.X - e.X, m_Origin.Y + m_StartPoint.Y - e.Y)
+            m_StartPoint = e.Location
+            CheckBounds(newOrigin)
+            If newOrigin <> m_Origin Then
+                m_panned = True
+                Origin = newOrigin
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Keeps a selection corner on the picture: X within 0..width, Y within 0..height.
+    ''' </summary>
+    Private Sub CheckSelectBounds(ByRef aPoint As Point)
+        aPoint.X = Math.Max(0, Math.Min(aPoint.X, m_OriginalImage.Width))
+        aPoint.Y = Math.Max(0, Math.Min(aPoint.Y, m_OriginalImage.Height))
+    End Sub
+#End Region
+
+#Region "Drawing"
+
+    ''' <summary>
+    ''' A picture smaller than the panel is centred; a larger one shows the part from Origin that
+    ''' fits the panel.
+    ''' </summary>
+    Private Sub setDrawingSize()
+        If m_OriginalImage Is Nothing Then Exit Sub
+        m_DrawWidth = Math.Min(m_OriginalImage.Width, Me.ClientSize.Width)
+        m_DrawHeight = Math.Min(m_OriginalImage.Height, Me.ClientSize.Height)
+        m_Offset = New Point((Me.ClientSize.Width - m_DrawWidth) \ 2, (Me.ClientSize.Height - m_DrawHeight) \ 2)
+        CheckBounds(m_Origin)
+        DestRect = New Rectangle(m_Offset.X, m_Offset.Y, m_DrawWidth, m_DrawHeight)
+    End Sub
+
+    Private Sub DrawImage(ByRef g As Graphics)
+        If m_OriginalImage Is Nothing Then Exit Sub
+        setDrawingSize()
+        SrcRect = New Rectangle(m_Origin.X, m_Origin.Y, m_DrawWidth, m_DrawHeight)
+        g.DrawImage(m_OriginalImage, DestRect, SrcRect, GraphicsUnit.Pixel)
+        If m_showCells Then
+            For Each rect As Rectangle In m_cellRectangles
+                drawPictureRectangle(g, rect, m_cellPenColor, m_cellPenSize, m_cellDashStyle)
+            Next
+        End If
+        If m_showFutoshiki Then
+            For Each rect As Rectangle In m_futoRectangles
+                drawPictureRectangle(g, rect, m_futoPenColor, m_futoPenSize, m_futoDashStyle)
+            Next
+        End If
+        If m_selectRectangle.Width > 0 AndAlso m_selectRectangle.Height > 0 Then
+            Dim topLeft As Point = getRelSelectPos(0, 0)
+            Dim bottomRight As Point = getRelSelectPos(m_selectRectangle.Width, m_selectRectangle.Height)
+            drawScreenRectangle(g, topLeft, bottomRight, m_selectPenColor, m_selectPenSize, m_selectDashStyle)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' rect is in picture coordinates; a part outside the visible window is drawn on its edge.
+    ''' </summary>
+    Private Sub drawPictureRectangle(ByVal g As Graphics, ByVal rect As Rectangle, ByVal penColor As Color, ByVal penSize As Integer, ByVal dashStyle As DashStyle)
+        drawScreenRectangle(g, getRelPos(rect.Left, rect.Top), getRelPos(rect.Right, rect.Bottom), penColor, penSize, dashStyle)
+    End Sub
+
+    Private Sub drawScreenRectangle(ByVal g As Graphics, ByVal topLeft As Point, ByVal bottomRight As Point, ByVal penColor As Color, ByVal penSize As Integer, ByVal dashStyle As DashStyle)
+        Using p As New Pen(penColor, penSize)
+            p.DashStyle = dashStyle
+            g.DrawRectangle(p, topLeft.X, topLeft.Y, bottomRight.X - topLeft.X, bottomRight.Y - topLeft.Y)
+        End Using
+    End Sub
 #End Region
 
     ''' <summary>

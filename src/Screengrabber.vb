@@ -174,6 +174,40 @@ Public Class ScreenGrabber
     ''' <remarks>
     ''' This handles mouse up above the hidden window.
     ''' </remarks>
+    ''' <remarks>
+    ''' These start a drag: the MouseMove handlers move the form by the offset from this point.
+    ''' </remarks>
+    Private Sub TopPanel_Mousedown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        mousePoint = e.Location
+        Me.Cursor = Cursors.SizeAll
+    End Sub
+    Private Sub hiddenForm_Mousedown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        mousePoint = e.Location
+        hiddenForm.Cursor = Cursors.SizeAll
+    End Sub
+    ''' <remarks>
+    ''' Shows the frame as a dialog. On OK its place and size are stored, and the screen region
+    ''' inside the red frame, below the top strip, is taken once both windows are off the screen.
+    ''' On Cancel it returns Nothing.
+    ''' </remarks>
+    Public Function GetGrabRegion() As Bitmap
+        Dim result As DialogResult = Me.ShowDialog()
+        Dim region As Rectangle = Me.RectangleToScreen(New Rectangle(Me.DisplayRectangle.X + 1, Me.DisplayRectangle.Y + 17, Me.DisplayRectangle.Width - 2, Me.DisplayRectangle.Height - 18))
+        hiddenForm.Hide()
+        If result <> Windows.Forms.DialogResult.OK Then
+            Return Nothing
+        End If
+        GlobalVariables.CurrentProgramOptions.GrabRectangle = New Rectangle(Me.Location, Me.Size)
+        ' Lets the windows underneath repaint before the screen is read.
+        Application.DoEvents()
+        Threading.Thread.Sleep(200)
+        Application.DoEvents()
+        Dim grab As New Bitmap(region.Width, region.Height, Imaging.PixelFormat.Format24bppRgb)
+        Using g As Graphics = Graphics.FromImage(grab)
+            g.CopyFromScreen(region.Location, Point.Empty, region.Size)
+        End Using
+        Return grab
+    End Function
     Private Sub hiddenForm_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles hiddenForm.MouseUp
         mousePoint = New Point
         hiddenForm.Cursor = Cursors.Default

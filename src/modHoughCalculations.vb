@@ -256,6 +256,15 @@ Public Module HoughCalculations
         dMax = bmp.Width                        'Number of pixels
         alphaMin = fromAngle
         alphaMax = toAngle
+        ' The sin and cos tables are filled once, in half-degree steps for a whole turn.
+        If cSin Is Nothing Then
+            ReDim cSin(719)
+            ReDim cCos(719)
+            For i = 0 To 719
+                cSin(i) = Sin(i * PI / 360)
+                cCos(i) = Cos(i * PI / 360)
+            Next
+        End If
         ' in VB.net this array will automatically be initialized with 0 values
         ReDim cHMatrix(dMax - dMin, CInt((alphaMax - alphaMin) * 2))
     End Sub
