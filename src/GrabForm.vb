@@ -371,9 +371,10 @@ Public Class GrabForm
     ''' </summary>
     Public Sub setControls()
         programControl = True
-        ' Changing this index fires its SelectedIndexChanged handler, which fills the four grid
-        ' controls from the matching detection set.
+        ' The SelectedIndexChanged handler fills the four grid controls from the matching
+        ' detection set. It fires only when the index changes, so it is called here as well.
         futoshikiCheck.SelectedIndex = CurrentProgramOptions.FutoshikiCheck
+        futoshikiCheck_SelectedIndexChanged(futoshikiCheck, EventArgs.Empty)
         blackLevel.Value = CType(CurrentProgramOptions.BlackLevel, Decimal)
         emptyCell.SelectedIndex = CurrentProgramOptions.EmptyCell
         emptyFutoshiki.SelectedIndex = CurrentProgramOptions.EmptyFutoshiki

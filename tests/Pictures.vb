@@ -1,6 +1,9 @@
 Imports System.Drawing.Drawing2D
 Imports System.Reflection
 
+' The tests share the program's modules and windows, so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Draws the puzzles the tests read, and reaches the form's private steps the way its buttons do.
 ''' </summary>
