@@ -55,6 +55,8 @@ Public Class ScreenGrabber
         ' see-through.
         Me.BackColor = Color.Cyan
         Me.TransparencyKey = Color.Cyan
+        ' Manual keeps the stored place from being replaced by the designer's centred start.
+        Me.StartPosition = FormStartPosition.Manual
         Location = GlobalVariables.CurrentProgramOptions.GrabRectangle.Location
         Me.Size = GlobalVariables.CurrentProgramOptions.GrabRectangle.Size
         Me.Refresh()

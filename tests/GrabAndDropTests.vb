@@ -1,0 +1,59 @@
+''' <summary>
+''' The screen grab and dropped files, through the main window.
+''' </summary>
+Public Class GrabAndDropTests
+    Implements IDisposable
+
+    Private ReadOnly form As GrabForm = OpenGrabForm()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        form.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Presses the grab window's button once it is up, then clicks Grab.
+    ''' </summary>
+    Private Sub GrabPressing(ByVal press As Func(Of ScreenGrabber, Button))
+        Dim timer As New Timer With {.Interval = 500}
+        AddHandler timer.Tick, Sub()
+                                   timer.Stop()
+                                   press(Application.OpenForms.OfType(Of ScreenGrabber).Single()).PerformClick()
+                               End Sub
+        timer.Start()
+        form.grabImage.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub GrabTakesTheRegionInsideTheFrameAndRemembersItsPlace()
+        Dim target As New Form With {.FormBorderStyle = FormBorderStyle.None, .BackColor = Color.Magenta, .StartPosition = FormStartPosition.Manual, .Location = New Point(500, 300), .Size = New Size(400, 400)}
+        target.Show()
+        Application.DoEvents()
+        GlobalVariables.CurrentProgramOptions.GrabRectangle = New Rectangle(550, 350, 200, 150)
+        GrabPressing(Function(grabber) grabber.ButtonGrab)
+        target.Close()
+        Dim grabbed As Bitmap = form.srcPicture.Image
+        Assert.Equal(Color.Magenta.ToArgb(), grabbed.GetPixel(grabbed.Width \ 2, grabbed.Height \ 2).ToArgb())
+        Assert.Equal(New Point(550, 350), GlobalVariables.CurrentProgramOptions.GrabRectangle.Location)
+        Assert.Equal(New Size(200, 150), GlobalVariables.CurrentProgramOptions.GrabRectangle.Size)
+
+        GrabPressing(Function(grabber) grabber.ButtonClose)
+        Assert.Same(grabbed, form.srcPicture.Image)
+    End Sub
+
+    <Fact>
+    Public Sub DroppedFilesAndFoldersAreEachInterpreted()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "grabber-drop")
+        If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+        IO.Directory.CreateDirectory(folder)
+        Dim second() As String = InterpretTests.Puzzle.Reverse().ToArray()
+        Dim files() As String = {IO.Path.Combine(IO.Path.GetTempPath(), "first.png"), folder}
+        DrawSudoku(InterpretTests.Puzzle).Save(files(0), Imaging.ImageFormat.Png)
+        DrawSudoku(second).Save(folder & "/second.bmp", Imaging.ImageFormat.Bmp)
+        IO.File.WriteAllText(folder & "/notes.txt", "not a picture")
+        Dim drop As New DragEventArgs(New DataObject(DataFormats.FileDrop, files), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
+        CallPrivate(form, "GrabForm_DragDrop", form, drop)
+        Dim expected As String = "first.png" & vbCrLf & String.Join(vbCrLf, InterpretTests.Puzzle) & vbCrLf &
+                                 "second.bmp" & vbCrLf & String.Join(vbCrLf, second) & vbCrLf
+        Assert.Equal(expected, form.outputText.Text)
+    End Sub
+End Class
