@@ -361,18 +361,17 @@ Partial Public Class ImagePanner
 
     ''' <summary>
     ''' The select button starts a selection at the picture point under the mouse; the scroll
-    ''' button starts a pan. The second press of a double-click keeps the selection for the crop.
+    ''' button starts a pan. The old selection stays until the mouse moves, so that a
+    ''' double-click crops it.
     ''' </summary>
     Private Sub ImagePanner_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
-        If m_OriginalImage Is Nothing OrElse e.Clicks > 1 Then Exit Sub
+        If m_OriginalImage Is Nothing Then Exit Sub
         setMousePos(e.X, e.Y)
         EndPoint = e.Location
         If e.Button = m_SelectMouseButton AndAlso m_allowselect Then
             m_selectStart = m_MousePos
             CheckSelectBounds(m_selectStart)
-            m_selectRectangle = Rectangle.Empty
             Me.Cursor = Cursors.Cross
-            Me.Invalidate()
         ElseIf e.Button = m_ScrollMouseButton Then
             m_StartPoint = e.Location
             Me.Cursor = Cursors.SizeAll

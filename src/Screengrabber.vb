@@ -13,6 +13,10 @@ Public Class ScreenGrabber
     Private WithEvents hiddenForm As New Form
     Private mousePoint As New Point
     Private processResize As Boolean
+    ''' <summary>
+    ''' The screen region inside the red frame, below the top strip, at the last grab.
+    ''' </summary>
+    Private region As Rectangle
     ''' <remarks>
     ''' This class constructor calls the designer generated Initialize procedure.
     ''' </remarks>
@@ -55,10 +59,13 @@ Public Class ScreenGrabber
         ' see-through.
         Me.BackColor = Color.Cyan
         Me.TransparencyKey = Color.Cyan
-        ' Manual keeps the stored place from being replaced by the designer's centred start.
-        Me.StartPosition = FormStartPosition.Manual
-        Location = GlobalVariables.CurrentProgramOptions.GrabRectangle.Location
-        Me.Size = GlobalVariables.CurrentProgramOptions.GrabRectangle.Size
+        ' Before the first grab nothing is stored, and the designer's centred frame is kept.
+        ' Manual keeps a stored place from being replaced by that centred start.
+        If Not GlobalVariables.CurrentProgramOptions.GrabRectangle.IsEmpty Then
+            Me.StartPosition = FormStartPosition.Manual
+            Location = GlobalVariables.CurrentProgramOptions.GrabRectangle.Location
+            Me.Size = GlobalVariables.CurrentProgramOptions.GrabRectangle.Size
+        End If
         Me.Refresh()
         AutoTimer.Start()
 
@@ -188,18 +195,26 @@ Public Class ScreenGrabber
         hiddenForm.Cursor = Cursors.SizeAll
     End Sub
     ''' <remarks>
+    ''' On OK the place and the region are read while the form closes: Mono no longer knows a
+    ''' dialog's place once it is hidden.
+    ''' </remarks>
+    Private Sub ScreenGrabber_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If DialogResult = Windows.Forms.DialogResult.OK Then
+            GlobalVariables.CurrentProgramOptions.GrabRectangle = New Rectangle(Me.Location, Me.Size)
+            region = Me.RectangleToScreen(New Rectangle(Me.DisplayRectangle.X + 1, Me.DisplayRectangle.Y + 17, Me.DisplayRectangle.Width - 2, Me.DisplayRectangle.Height - 18))
+        End If
+    End Sub
+    ''' <remarks>
     ''' Shows the frame as a dialog. On OK its place and size are stored, and the screen region
     ''' inside the red frame, below the top strip, is taken once both windows are off the screen.
     ''' On Cancel it returns Nothing.
     ''' </remarks>
     Public Function GetGrabRegion() As Bitmap
         Dim result As DialogResult = Me.ShowDialog()
-        Dim region As Rectangle = Me.RectangleToScreen(New Rectangle(Me.DisplayRectangle.X + 1, Me.DisplayRectangle.Y + 17, Me.DisplayRectangle.Width - 2, Me.DisplayRectangle.Height - 18))
         hiddenForm.Hide()
         If result <> Windows.Forms.DialogResult.OK Then
             Return Nothing
         End If
-        GlobalVariables.CurrentProgramOptions.GrabRectangle = New Rectangle(Me.Location, Me.Size)
         ' Lets the windows underneath repaint before the screen is read.
         Application.DoEvents()
         Threading.Thread.Sleep(200)

@@ -11,13 +11,16 @@ Public Class GrabAndDropTests
     End Sub
 
     ''' <summary>
-    ''' Presses the grab window's button once it is up, then clicks Grab.
+    ''' Clicks Grab, then moves the grab window by its top strip and presses its button.
     ''' </summary>
     Private Sub GrabPressing(ByVal press As Func(Of ScreenGrabber, Button))
         Dim timer As New Timer With {.Interval = 500}
         AddHandler timer.Tick, Sub()
                                    timer.Stop()
-                                   press(Application.OpenForms.OfType(Of ScreenGrabber).Single()).PerformClick()
+                                   Dim grabber As ScreenGrabber = Application.OpenForms.OfType(Of ScreenGrabber).Single()
+                                   CallPrivate(grabber, "TopPanel_Mousedown", grabber.TopPanel, New MouseEventArgs(MouseButtons.Left, 1, 50, 5, 0))
+                                   CallPrivate(grabber, "TopPanel_MouseMove", grabber.TopPanel, New MouseEventArgs(MouseButtons.Left, 0, 60, 15, 0))
+                                   press(grabber).PerformClick()
                                End Sub
         timer.Start()
         form.grabImage.PerformClick()
@@ -28,7 +31,7 @@ Public Class GrabAndDropTests
         Dim target As New Form With {.FormBorderStyle = FormBorderStyle.None, .BackColor = Color.Magenta, .StartPosition = FormStartPosition.Manual, .Location = New Point(500, 300), .Size = New Size(400, 400)}
         target.Show()
         Application.DoEvents()
-        GlobalVariables.CurrentProgramOptions.GrabRectangle = New Rectangle(550, 350, 200, 150)
+        GlobalVariables.CurrentProgramOptions.GrabRectangle = New Rectangle(540, 340, 200, 150)
         GrabPressing(Function(grabber) grabber.ButtonGrab)
         target.Close()
         Dim grabbed As Bitmap = form.srcPicture.Image
