@@ -18,7 +18,7 @@ Public Class MainWindowTests
         Assert.Equal(0.95D, form.blackLevel.Value)
         Assert.Equal("Adaptive", form.MonochromeMethod.Text)
         Assert.True(form.IndividualOCRCheckBox.Checked)
-        Assert.Equal(4, SimpleOCR.individual_zones(0).Count)
+        Assert.Equal(6, SimpleOCR.individual_zones(0).Count)
     End Sub
 
     <Fact>

@@ -95,7 +95,7 @@ Public Class OcrTests
         training.LearnedImagesTreeView.SelectedNode = training.LearnedImagesTreeView.Nodes(1).Nodes(1)
         training.ButtonDel.PerformClick()
         training.ButtonClose.PerformClick()
-        Assert.Equal(4, SimpleOCR.individual_zones(1).Count)
+        Assert.Equal(6, SimpleOCR.individual_zones(1).Count)
 
         training = OpenTraining()
         training.LearnedImagesTreeView.SelectedNode = training.LearnedImagesTreeView.Nodes(0).Nodes(0)
@@ -104,7 +104,7 @@ Public Class OcrTests
         training.ButtonDel.PerformClick()
         training.ButtonUse.PerformClick()
         Assert.True(SimpleOCR.individual_zones(0)(0).packedimage.ignore)
-        Assert.Equal(3, SimpleOCR.individual_zones(1).Count)
-        Assert.Equal(4, ImportExport.LoadPackedImages(samples)(1).Count)
+        Assert.Equal(5, SimpleOCR.individual_zones(1).Count)
+        Assert.Equal(6, ImportExport.LoadPackedImages(samples)(1).Count)
     End Sub
 End Class
