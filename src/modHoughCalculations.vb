@@ -192,7 +192,7 @@ Public Module HoughCalculations
         End If
 
         ' init the cHMatrix. 
-        InitHough(alphaMin, alphaMax, monoBitmap)
+        InitHough(alphaMin, alphaMax, monoBitmap, dMin, dMax)
 
         If Orientation = OrientationType.Horizontal Then
             For j = yFrom To yTo
@@ -249,11 +249,11 @@ Public Module HoughCalculations
         Next alpha
     End Sub
 
-    Public Sub InitHough(ByVal fromAngle As Double, ByVal toAngle As Double, ByRef bmp As Bitmap)
-        ' d always ranges from 0 to the bitmap width, whatever the orientation. ReDim bounds are
-        ' inclusive, giving Width + 1 d bins and (toAngle - fromAngle) * 2 + 1 angle bins.
-        dMin = 0                                'Number of pixels
-        dMax = bmp.Width                        'Number of pixels
+    Public Sub InitHough(ByVal fromAngle As Double, ByVal toAngle As Double, ByRef bmp As Bitmap, ByVal fromD As Integer, ByVal toD As Integer)
+        ' d ranges from fromD to toD, as the caller of CalcHough passed them. ReDim bounds are
+        ' inclusive, giving toD - fromD + 1 d bins and (toAngle - fromAngle) * 2 + 1 angle bins.
+        dMin = fromD                            'Number of pixels
+        dMax = toD                              'Number of pixels
         alphaMin = fromAngle
         alphaMax = toAngle
         ' The sin and cos tables are filled once, in half-degree steps for a whole turn.

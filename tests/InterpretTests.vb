@@ -20,6 +20,12 @@ Public Class InterpretTests
     End Sub
 
     <Fact>
+    Public Sub InterpretReadsAGridTallerThanItIsWide()
+        ShowPicture(form, New Bitmap(DrawSudoku(Puzzle), 490, 640))
+        Assert.Equal(String.Join(vbCrLf, Puzzle), Interpret(form))
+    End Sub
+
+    <Fact>
     Public Sub InterpretReadsBoxedFutoshikiSigns()
         Dim lines() As String = {"1<2.3", "V . ^", "3.1>2", ". . .", "2.3.1"}
         form.futoshikiCheck.SelectedIndex = 1
