@@ -69,10 +69,10 @@ Public Module ImageManipulation
         ' monoBitmap now refers to the same bitmap object as image.
         monoBitmap = image
         skew = HoughCalculations.GetSkewAngle(image)
-        ' Skew is in degrees, as it goes to RotateTransform; tilts of 0.1 degrees or less are left
-        ' alone, and the sign is flipped to turn the image back.
+        ' Skew is in degrees, as it goes to RotateTransform, and is already the turn that
+        ' straightens the image; tilts of 0.1 degrees or less are left alone.
         If (Math.Abs(skew) > 0.1) Then
-            Return RotateImage(image, -skew)
+            Return RotateImage(image, skew)
         Else
             Return image
         End If
@@ -81,8 +81,8 @@ Public Module ImageManipulation
     Public Function RotateImage(ByVal bmp As Bitmap, ByVal angle As Double) As Bitmap
         Dim tempimage As New System.Drawing.Bitmap(bmp.Width, bmp.Height, PixelFormat.Format24bppRgb)
         ' Matching the source resolution makes DrawImage(bmp, 0, 0) draw one pixel per pixel
-        ' instead of rescaling by DPI.
-        tempimage.SetResolution(bmp.HorizontalResolution, bmp.VerticalResolution)
+        ' instead of rescaling by DPI; a source without one (0 dpi) has none to match.
+        If bmp.HorizontalResolution > 0 Then tempimage.SetResolution(bmp.HorizontalResolution, bmp.VerticalResolution)
         Dim g As Graphics = Graphics.FromImage(tempimage)
 
         Try

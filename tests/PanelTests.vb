@@ -59,6 +59,24 @@ Public Class PanelTests
     End Sub
 
     <Fact>
+    Public Sub CropStraightensAPuzzleTurnedEitherWay()
+        form.gridPercent.Value = 70
+        For Each angle In {-4, 4}
+            Dim turned As New Bitmap(420, 420)
+            Using g As Graphics = Graphics.FromImage(turned)
+                g.Clear(Color.White)
+                g.TranslateTransform(210, 210)
+                g.RotateTransform(angle)
+                g.DrawImage(DrawSudoku(InterpretTests.Puzzle, 38), -181, -181)
+            End Using
+            ShowPicture(form, turned)
+            Drag(MouseButtons.Left, OnPanel(0, 0), OnPanel(420, 420))
+            form.ButtonCrop.PerformClick()
+            Assert.Equal(String.Join(vbCrLf, InterpretTests.Puzzle), Interpret(form))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ALargePicturePansWithinItsBoundsAndANewPictureDropsTheSelection()
         ShowPicture(form, New Bitmap(600, 500))
         Dim panel As ImagePanner = form.srcPicture
