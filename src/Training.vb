@@ -100,8 +100,8 @@ Public Class Training
     End Sub
 
     Private Sub AddInterpretedImages()
-        ' Slot 0 holds cells read as "." and slots 1 to 9 hold digits, so the array has ten
-        ' entries against nine for learned images.
+        ' Slot 0 holds cells read as the Empty Digit and slots 1 to 9 hold digits, so the array
+        ' has ten entries against nine for learned images.
         Dim treeviewDigits(9) As TreeNode
         Dim a, j As Integer
 
@@ -113,13 +113,13 @@ Public Class Training
         If interpretedGlyphs IsNot Nothing Then
             For j = 0 To interpretedGlyphs.Count - 1
                 Dim msg As String = "Image at R" & interpretedGlyphs.Item(j).irow & "C" & interpretedGlyphs.Item(j).icol
-                If interpretedGlyphs.Item(j).iValue = "." Then
+                ' Each Empty Digit a glyph can be read with (".", "0" or "_") has the value 0.
+                If Val(interpretedGlyphs.Item(j).iValue) = 0 Then
                     ' The node Name is the index into interpretedGlyphs, which AddNewImage reads
                     ' back.
                     treeviewDigits(0).Nodes.Add(j.ToString, msg)
                 Else
-                    ' iValue must be "." or "1" to "9" here; the value is used directly as the
-                    ' slot index.
+                    ' iValue is "1" to "9" here; the value is used directly as the slot index.
                     treeviewDigits(CInt(interpretedGlyphs.Item(j).iValue)).Nodes.Add(j.ToString, msg)
                 End If
             Next

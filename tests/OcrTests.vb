@@ -90,6 +90,16 @@ Public Class OcrTests
     End Sub
 
     <Fact>
+    Public Sub TrainingListsAGlyphReadAsTheEmptyDigitUnderEmpty()
+        form.emptyCell.SelectedIndex = 2
+        ShowPicture(form, DrawSudoku(InterpretTests.Puzzle.Select(Function(row) row.Replace("7", "X")).ToArray()))
+        Assert.StartsWith("53___", Interpret(form))
+        Dim training As Training = OpenTraining()
+        Assert.Contains("Image at R1C5", From node As TreeNode In training.NewImagesTreeView.Nodes(0).Nodes Select node.Text)
+        training.ButtonClose.PerformClick()
+    End Sub
+
+    <Fact>
     Public Sub TrainingDeletesAndDisablesSamplesOnUseAndCloseLeavesThem()
         Dim training As Training = OpenTraining()
         training.LearnedImagesTreeView.SelectedNode = training.LearnedImagesTreeView.Nodes(1).Nodes(1)
