@@ -181,9 +181,6 @@ Public Class ScreenGrabber
         End If
     End Sub
     ''' <remarks>
-    ''' This handles mouse up above the hidden window.
-    ''' </remarks>
-    ''' <remarks>
     ''' These start a drag: the MouseMove handlers move the form by the offset from this point.
     ''' </remarks>
     Private Sub TopPanel_Mousedown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
@@ -206,8 +203,9 @@ Public Class ScreenGrabber
     End Sub
     ''' <remarks>
     ''' Shows the frame as a dialog. On OK its place and size are stored, and the screen region
-    ''' inside the red frame, below the top strip, is taken once both windows are off the screen.
-    ''' On Cancel it returns Nothing.
+    ''' inside the red frame, below the top strip, is taken once both windows are off the screen;
+    ''' of a frame partly past the screen's edge, the part on the screen. On Cancel, or when no
+    ''' part is on the screen, it returns Nothing.
     ''' </remarks>
     Public Function GetGrabRegion() As Bitmap
         Dim result As DialogResult = Me.ShowDialog()
@@ -219,12 +217,18 @@ Public Class ScreenGrabber
         Application.DoEvents()
         Threading.Thread.Sleep(200)
         Application.DoEvents()
+        ' Only the part of the region that lies on the screen can be read; with none, nothing is.
+        region.Intersect(SystemInformation.VirtualScreen)
+        If region.IsEmpty Then Return Nothing
         Dim grab As New Bitmap(region.Width, region.Height, Imaging.PixelFormat.Format24bppRgb)
         Using g As Graphics = Graphics.FromImage(grab)
             g.CopyFromScreen(region.Location, Point.Empty, region.Size)
         End Using
         Return grab
     End Function
+    ''' <remarks>
+    ''' This handles mouse up above the hidden window.
+    ''' </remarks>
     Private Sub hiddenForm_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles hiddenForm.MouseUp
         mousePoint = New Point
         hiddenForm.Cursor = Cursors.Default

@@ -44,6 +44,21 @@ Public Class GrabAndDropTests
     End Sub
 
     <Fact>
+    Public Sub GrabTakesOnlyThePartOfTheFrameOnTheScreen()
+        Dim screen As Rectangle = SystemInformation.VirtualScreen
+        GlobalVariables.CurrentProgramOptions.GrabRectangle = New Rectangle(screen.Right - 110, screen.Bottom - 110, 200, 150)
+        GrabPressing(Function(grabber) grabber.ButtonGrab)
+        ' Moved to 100 left of the right edge and 100 above the bottom; the region starts 1 and 17
+        ' pixels further in.
+        Dim grabbed As Bitmap = form.srcPicture.Image
+        Assert.Equal(New Size(99, 83), grabbed.Size)
+        ' Below the screen's bottom edge nothing is taken and the picture stays.
+        GlobalVariables.CurrentProgramOptions.GrabRectangle = New Rectangle(0, screen.Bottom - 20, 200, 150)
+        GrabPressing(Function(grabber) grabber.ButtonGrab)
+        Assert.Same(grabbed, form.srcPicture.Image)
+    End Sub
+
+    <Fact>
     Public Sub DroppedFilesAndFoldersAreEachInterpreted()
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "grabber-drop")
         If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
