@@ -24,8 +24,9 @@ Module EdgeDetection
         Dim bScan0 As IntPtr = bData.Scan0
         Dim aScan0 As IntPtr = aData.Scan0
 
-        ' Width*3 bytes per row times the height; a 100x50 image gives 15000.
-        Dim nVal As Integer = b.Height * b.Width * 3
+        ' Stride bytes per row (Width*3 rounded up to a multiple of 4) times the height; a 100x50
+        ' image gives 15000.
+        Dim nVal As Integer = b.Height * ScanLineLength
         Dim bytes(nVal - 1) As Byte
         Dim prime(nVal - 1) As Byte
         Marshal.Copy(bScan0, bytes, 0, nVal)
@@ -33,17 +34,18 @@ Module EdgeDetection
 
         Dim l As Integer = a.Width * 3
 
-        Dim idx2 As Integer = 0
+        Dim idx2 As Integer = ScanLineLength - l + 6
         Dim delta As Integer = 0
         Dim maxPix As Integer = 0
-        ' Start one stride plus one 3-byte pixel in, so the first row and the first pixel of the
-        ' first row are never written.
+        ' Start one stride plus one 3-byte pixel in, and step over the last pixel of a row, its
+        ' padding and the first pixel of the next, so the first and last rows and columns are never
+        ' written.
         Dim i1 As Integer = ScanLineLength + 3
         Dim i2 As Integer = ScanLineLength + 3
         Dim i As Integer
         Dim j As Integer
         For i = 1 To b.Height - 1
-            For j = 1 To l - 3
+            For j = 1 To l - 6
                 ' Each neighbour is the same channel in a nearby pixel: ±3 moves one pixel
                 ' sideways and ±stride moves one row. tr is one row up and one pixel right; br is
                 ' one row down and one pixel left.
@@ -101,6 +103,7 @@ Module EdgeDetection
         Marshal.Copy(bytes, 0, bScan0, nVal)
         b.UnlockBits(bData)
         a.UnlockBits(aData)
+        a.Dispose()
     End Sub
 
     ''' <summary>
@@ -116,7 +119,7 @@ Module EdgeDetection
         Dim bScan0 As IntPtr = bData.Scan0
         Dim aScan0 As IntPtr = aData.Scan0
 
-        Dim nVal As Integer = b.Height * b.Width * 3
+        Dim nVal As Integer = b.Height * ScanLineLength
         Dim bytes(nVal - 1) As Byte
         Dim prime(nVal - 1) As Byte
         Marshal.Copy(bScan0, bytes, 0, nVal)
@@ -124,7 +127,7 @@ Module EdgeDetection
 
         Dim l As Integer = a.Width * 3
 
-        Dim idx2 As Integer = 0
+        Dim idx2 As Integer = ScanLineLength - l + 6
         Dim delta As Integer = 0
         Dim maxPix As Integer = 0
 
@@ -133,7 +136,7 @@ Module EdgeDetection
         Dim i As Integer
         Dim j As Integer
         For i = 1 To b.Height - 1
-            For j = 1 To l - 3
+            For j = 1 To l - 6
 
                 Dim tr As Integer = i2 - ScanLineLength + 3
                 Dim br As Integer = i2 + ScanLineLength - 3
@@ -177,6 +180,7 @@ Module EdgeDetection
         Marshal.Copy(bytes, 0, bScan0, nVal)
         b.UnlockBits(bData)
         a.UnlockBits(aData)
+        a.Dispose()
     End Sub
 
     ''' <summary>
@@ -194,7 +198,7 @@ Module EdgeDetection
         Dim bScan0 As IntPtr = bData.Scan0
         Dim aScan0 As IntPtr = aData.Scan0
 
-        Dim nVal As Integer = b.Height * b.Width * 3
+        Dim nVal As Integer = b.Height * ScanLineLength
         Dim bytes(nVal - 1) As Byte
         Dim prime(nVal - 1) As Byte
         Marshal.Copy(bScan0, bytes, 0, nVal)
@@ -202,7 +206,7 @@ Module EdgeDetection
 
         Dim l As Integer = a.Width * 3
 
-        Dim idx2 As Integer = 0
+        Dim idx2 As Integer = ScanLineLength - l + 6
         Dim delta As Integer = 0
         Dim maxPix As Integer = 0
 
@@ -211,7 +215,7 @@ Module EdgeDetection
         Dim i As Integer
         Dim j As Integer
         For i = 1 To b.Height - 1
-            For j = 1 To l - 3
+            For j = 1 To l - 6
 
                 Dim tr As Integer = i2 - ScanLineLength + 3
                 Dim br As Integer = i2 + ScanLineLength - 3
@@ -256,6 +260,7 @@ Module EdgeDetection
         Marshal.Copy(bytes, 0, bScan0, nVal)
         b.UnlockBits(bData)
         a.UnlockBits(aData)
+        a.Dispose()
         Return True
     End Function
 End Module

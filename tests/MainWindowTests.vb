@@ -51,6 +51,26 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Public Sub ShowEdgeFiltersTreatEveryRowOfAPictureAlike()
+        Dim picture As New Bitmap(301, 200)
+        Using g As Graphics = Graphics.FromImage(picture)
+            g.Clear(Color.White)
+            g.FillRectangle(Brushes.Black, 150, 0, 151, 200)
+        End Using
+        ShowPicture(form, picture)
+        form.MonochromeMethod.SelectedIndex = 1
+        For mode = 1 To 3
+            form.EdgeDetectionMode.SelectedIndex = mode
+            form.ButtonShow.PerformClick()
+            Dim shown As Bitmap = form.srcPicture.Image
+            Dim middle = From x In Enumerable.Range(0, 301) Select shown.GetPixel(x, 100).ToArgb()
+            For y = 1 To 198
+                Assert.Equal(middle, From x In Enumerable.Range(0, 301) Select shown.GetPixel(x, y).ToArgb())
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub DefaultRestoresTheDefaultSettings()
         form.gridPercent.Value = 50
         form.IndividualOCRCheckBox.Checked = False
