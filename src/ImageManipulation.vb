@@ -127,20 +127,24 @@ Public Module ImageManipulation
             'Remove diagonals
             For x = 0 To image.Width - 1
                 ' Solves the line D = y*cos(alpha) - x*sin(alpha) for y, then whitens a band five
-                ' pixels tall around it.
-                y = CInt((diagline1.D + x * sinAngle1) / cosAngle1)
-                For Dy = y - 2 To y + 2
-                    ' Only rows 1 to Height-1 are written.
-                    If Dy > 0 And Dy < image.Height Then
-                        image.SetPixel(x, Dy, Color.White)
-                    End If
-                Next
-                y = CInt((diagline2.D + x * sinAngle2) / cosAngle2)
-                For Dy = y - 2 To y + 2
-                    If Dy > 0 And Dy < image.Height Then
-                        image.SetPixel(x, Dy, Color.White)
-                    End If
-                Next
+                ' pixels tall around it; a line that was not found is left alone.
+                If diag1 Then
+                    y = CInt((diagline1.D + x * sinAngle1) / cosAngle1)
+                    For Dy = y - 2 To y + 2
+                        ' Only rows 1 to Height-1 are written.
+                        If Dy > 0 And Dy < image.Height Then
+                            image.SetPixel(x, Dy, Color.White)
+                        End If
+                    Next
+                End If
+                If diag2 Then
+                    y = CInt((diagline2.D + x * sinAngle2) / cosAngle2)
+                    For Dy = y - 2 To y + 2
+                        If Dy > 0 And Dy < image.Height Then
+                            image.SetPixel(x, Dy, Color.White)
+                        End If
+                    Next
+                End If
             Next
             Return True
         End If
@@ -384,6 +388,7 @@ Public Module ImageManipulation
         ' no alpha channel.
         g.DrawImage(srcBitmap, sourceRectangle, sourceRectangle, GraphicsUnit.Pixel)
         g.Save()
+        g.Dispose()
 
         Return destinationBitmap
     End Function

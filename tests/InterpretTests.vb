@@ -26,6 +26,21 @@ Public Class InterpretTests
     End Sub
 
     <Fact>
+    Public Sub InterpretKeepsTheTopLineOfATightGridCrossedByOneDiagonal()
+        Dim picture As Bitmap = DrawSudoku(Puzzle)
+        Using g As Graphics = Graphics.FromImage(picture), pen As New Pen(Color.Black, 2)
+            g.DrawLine(pen, 10, 10, 370, 370)
+        End Using
+        ShowPicture(form, picture.Clone(New Rectangle(9, 9, 364, 364), picture.PixelFormat))
+        Dim rows() As String = Interpret(form).Split({vbCrLf}, StringSplitOptions.None)
+        Assert.Equal(9, rows.Length)
+        ' The cells on the diagonal are left out.
+        For r = 0 To 8
+            Assert.Equal(Puzzle(r).Remove(r, 1), rows(r).Remove(r, 1))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub InterpretReadsBoxedFutoshikiSigns()
         Dim lines() As String = {"1<2.3", "V . ^", "3.1>2", ". . .", "2.3.1"}
         form.futoshikiCheck.SelectedIndex = 1
