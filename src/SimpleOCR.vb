@@ -50,6 +50,7 @@ Public Module SimpleOCR
         thisStructure.iValue = simpleChar.character
         tempImage = thisImage.Clone(useRectangle, Imaging.PixelFormat.Format24bppRgb)
         thisStructure.packedImage = ImportExport.packImage(tempImage)
+        tempImage.Dispose()
         thisStructure.irow = iRow
         thisStructure.icol = iCol
         ' Each read is recorded with its cut-out image and cell position, so the image can later
@@ -282,13 +283,16 @@ Public Module SimpleOCR
                                 thisImage = ImportExport.unpackImage(thisPacked)
                                 temp_rect = New Rectangle(0, 0, thisImage.Width, thisImage.Height)
                                 glyph_rect = findGlyphRectangle(thisImage, temp_rect)
+                                ' A sample with no glyph found (a zero-height rectangle) fails here
+                                ' and adds nothing to the average.
                                 Try
                                     getZonesFromBitmap(thisImage, glyph_rect, .zone, .ratio)
+                                    ' The average is summed from raw 0-255 zones before the sample is
+                                    ' normalised, so this call must come before normaliseZones.
+                                    addZones(.zone, .ratio, average_zones(i), storedRatio)
                                 Catch ex As Exception
                                 End Try
-                                ' The average is summed from raw 0-255 zones before the sample is
-                                ' normalised, so this call must come before normaliseZones.
-                                addZones(.zone, .ratio, average_zones(i), storedRatio)
+                                thisImage.Dispose()
                                 normaliseZones(.zone, Nothing, 0)
                             End If
                             individual_zones(i).Add(storedStructure)
@@ -438,13 +442,16 @@ Public Module SimpleOCR
                         thisImage = ImportExport.unpackImage(storedImage.packedimage)
                         temp_rect = New Rectangle(0, 0, thisImage.Width, thisImage.Height)
                         glyph_rect = findGlyphRectangle(thisImage, temp_rect)
-                        getZonesFromBitmap(thisImage, glyph_rect, storedImage.zone, storedImage.ratio)
-                        ' add the found zone to average
-                        addZones(storedImage.zone, storedImage.ratio, average_zones(i), storedRatio)
+                        ' As in InitOCR, a sample with no glyph found adds nothing to the average.
+                        Try
+                            getZonesFromBitmap(thisImage, glyph_rect, storedImage.zone, storedImage.ratio)
+                            ' add the found zone to average
+                            addZones(storedImage.zone, storedImage.ratio, average_zones(i), storedRatio)
+                        Catch
+                        End Try
+                        thisImage.Dispose()
                         'normalise the individual zones
                         normaliseZones(storedImage.zone, Nothing, 0)
-                    Else
-                        addZones(storedImage.zone, storedImage.ratio, average_zones(i), storedRatio)
                     End If
                     ' Samples are written back in list order, one list per digit.
                     bImportedImages(i).Add(storedImage.packedimage)
@@ -479,7 +486,7 @@ Public Module SimpleOCR
                 sString.Append(", ")
             End If
         Next
-        sString = New System.Text.StringBuilder()
+        sString.Append(vbNewLine)
         sString.Append("Dim default_zones()(,) As Integer = {")
         For pos = 0 To 8
             sString.Append(" _ " & vbNewLine & " New Integer(,){")

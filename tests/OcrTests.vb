@@ -116,5 +116,34 @@ Public Class OcrTests
         Assert.True(SimpleOCR.individual_zones(0)(0).packedimage.ignore)
         Assert.Equal(5, SimpleOCR.individual_zones(1).Count)
         Assert.Equal(6, ImportExport.LoadPackedImages(samples)(1).Count)
+        ' A disabled sample adds nothing to the average, as if it were gone.
+        Dim zones(,) As Integer = SimpleOCR.average_zones(0)
+        Dim ratio As Integer = SimpleOCR.average_ratios(0)
+        SimpleOCR.individual_zones(0).RemoveAt(0)
+        SimpleOCR.reTrain(False)
+        Assert.Equal(ratio, SimpleOCR.average_ratios(0))
+        Assert.Equal(zones, SimpleOCR.average_zones(0))
+    End Sub
+
+    <Fact>
+    Public Sub SaveRetrainsPastALearnedSampleInWhichNoGlyphIsFound()
+        Dim lists = ImportExport.LoadPackedImages(samples)
+        Dim blank As New Bitmap(12, 12)
+        Using g As Graphics = Graphics.FromImage(blank)
+            g.Clear(Color.White)
+        End Using
+        lists(0).Add(ImportExport.packImage(blank))
+        StartWithoutSamples()
+        ImportExport.SavePackedImages(lists, samples)
+        form.Close()
+        form = OpenGrabForm()
+        Dim training As Training = OpenTraining()
+        training.LearnedImagesTreeView.SelectedNode = training.LearnedImagesTreeView.Nodes(1).Nodes(0)
+        training.ButtonDel.PerformClick()
+        training.ButtonSave.PerformClick()
+        Assert.Equal(5, ImportExport.LoadPackedImages(samples)(1).Count)
+        form.IndividualOCRCheckBox.Checked = False
+        ShowPicture(form, DrawSudoku(InterpretTests.Puzzle, 42))
+        Assert.Equal(String.Join(vbCrLf, InterpretTests.Puzzle), Interpret(form))
     End Sub
 End Class
