@@ -103,8 +103,9 @@ Public Class GrabForm
     ''' </summary>
     Private Function interpretFile(ByVal fileName As String) As String
         Try
-            Dim interpFile As New Bitmap(fileName)
-            SetImage(interpFile)
+            Using interpFile As New Bitmap(fileName)
+                SetImage(interpFile)
+            End Using
             Return doInterpret(True)
         Catch ex As Exception
             Return ""
@@ -504,7 +505,9 @@ Public Class GrabForm
     End Sub
 
     Private Sub processFile(ByVal filename As String)
-        SetImage(New Bitmap(filename))
+        Using picture As New Bitmap(filename)
+            SetImage(picture)
+        End Using
     End Sub
 
     Private Sub buttonTrain_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonTrain.Click

@@ -14,8 +14,8 @@ Public Module GridInterpretation
         ' has its own pair of edge lines with a gap between cells, so lines are taken two at a
         ' time: 20 sorted Y lines give 10 rows.
         If useFutoshikiCheck = 1 Then
-            maxRow = CInt(allYs.Count / 2)
-            maxCol = CInt(allXs.Count / 2)
+            maxRow = allYs.Count \ 2
+            maxCol = allXs.Count \ 2
 
             ReDim CR(maxCol)
             ReDim CL(maxCol)

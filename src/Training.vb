@@ -176,6 +176,7 @@ Public Class Training
             For Each file As String In filePath
                 img = New Bitmap(file)
                 savePackedImage = ImportExport.packImage(img)
+                img.Dispose()
                 imgs(saveAsDigit).Add(savePackedImage)
             Next
         Next
