@@ -448,12 +448,12 @@ Public Class GrabForm
                 usegridPercent = CurrentProgramOptions.standardGridDetection.gridPercent
                 useCellTolerance = CurrentProgramOptions.standardGridDetection.CellTolerance
                 useCellBorder = CurrentProgramOptions.standardGridDetection.CellBorder
-                useFutoshikiTolerance = CurrentProgramOptions.standardGridDetection.futoshikiTolerance
+                useFutoshikiTolerance = CurrentProgramOptions.standardGridDetection.FutoshikiTolerance
             Case 1
                 usegridPercent = CurrentProgramOptions.boxedFutoshikiGridDetection.gridPercent
                 useCellTolerance = CurrentProgramOptions.boxedFutoshikiGridDetection.CellTolerance
                 useCellBorder = CurrentProgramOptions.boxedFutoshikiGridDetection.CellBorder
-                useFutoshikiTolerance = CurrentProgramOptions.boxedFutoshikiGridDetection.FutoShikiTolerance
+                useFutoshikiTolerance = CurrentProgramOptions.boxedFutoshikiGridDetection.FutoshikiTolerance
             Case 2
                 usegridPercent = CurrentProgramOptions.borderFutoshikiGridDetection.gridPercent
                 useCellTolerance = CurrentProgramOptions.borderFutoshikiGridDetection.CellTolerance

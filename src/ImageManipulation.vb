@@ -129,7 +129,7 @@ Public Module ImageManipulation
                 ' Solves the line D = y*cos(alpha) - x*sin(alpha) for y, then whitens a band five
                 ' pixels tall around it; a line that was not found is left alone.
                 If diag1 Then
-                    y = CInt((diagline1.D + x * sinAngle1) / cosAngle1)
+                    y = CInt((diagline1.d + x * sinAngle1) / cosAngle1)
                     For Dy = y - 2 To y + 2
                         ' Only rows 1 to Height-1 are written.
                         If Dy > 0 And Dy < image.Height Then
@@ -138,7 +138,7 @@ Public Module ImageManipulation
                     Next
                 End If
                 If diag2 Then
-                    y = CInt((diagline2.D + x * sinAngle2) / cosAngle2)
+                    y = CInt((diagline2.d + x * sinAngle2) / cosAngle2)
                     For Dy = y - 2 To y + 2
                         If Dy > 0 And Dy < image.Height Then
                             image.SetPixel(x, Dy, Color.White)
