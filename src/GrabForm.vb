@@ -381,9 +381,9 @@ Public Class GrabForm
         emptyFutoshiki.SelectedIndex = CurrentProgramOptions.EmptyFutoshiki
         IndividualOCRCheckBox.Checked = CurrentProgramOptions.IndividualGlyph
         SmoothScalingCheckBox.Checked = CurrentProgramOptions.SmoothScaling
-        SamplingSize.Value = CType(CurrentProgramOptions.AdaptiveThresholdSamplingSize, Decimal)
+        SamplingSize.Value = CurrentProgramOptions.AdaptiveThresholdSamplingSize
         EdgeDetectionMode.SelectedIndex = CurrentProgramOptions.EdgeDetectionFilter
-        EdgeThreshold.Value = CType(CurrentProgramOptions.EdgeThreshold, Decimal)
+        EdgeThreshold.Value = CurrentProgramOptions.EdgeThreshold
         MonochromeMethod.SelectedIndex = CurrentProgramOptions.MonochromeMethod
         programControl = False
         Me.Invalidate()

@@ -162,11 +162,11 @@ Public Module ImageManipulation
         For x = 1 To monoBitmap.Width - 2
             For y = 1 To monoBitmap.Height - 2
                 If Utils.IsBlack(monoBitmap, x, y) Then
-                    If Not Utils.IsBlack(monoBitmap, CInt(x + 1), CInt(y)) AndAlso Not Utils.IsBlack(monoBitmap, CInt(x - 1), CInt(y)) AndAlso Not Utils.IsBlack(monoBitmap, CInt(x), CInt(y + 1)) AndAlso Not Utils.IsBlack(monoBitmap, x, y - 1) Then
+                    If Not Utils.IsBlack(monoBitmap, x + 1, y) AndAlso Not Utils.IsBlack(monoBitmap, x - 1, y) AndAlso Not Utils.IsBlack(monoBitmap, x, y + 1) AndAlso Not Utils.IsBlack(monoBitmap, x, y - 1) Then
                         monoBitmap.SetPixel(x, y, Color.White)
                     End If
                 Else
-                    If Utils.IsBlack(monoBitmap, CInt(x + 1), CInt(y)) AndAlso Utils.IsBlack(monoBitmap, CInt(x - 1), CInt(y)) AndAlso Utils.IsBlack(monoBitmap, CInt(x), CInt(y + 1)) AndAlso Utils.IsBlack(monoBitmap, x, y - 1) Then
+                    If Utils.IsBlack(monoBitmap, x + 1, y) AndAlso Utils.IsBlack(monoBitmap, x - 1, y) AndAlso Utils.IsBlack(monoBitmap, x, y + 1) AndAlso Utils.IsBlack(monoBitmap, x, y - 1) Then
                         monoBitmap.SetPixel(x, y, Color.Black)
                     End If
                 End If

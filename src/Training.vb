@@ -24,7 +24,7 @@ Public Class Training
             ' currentDigit and currentImageIndex are set before Checked changes, so the
             ' CheckedChanged handler writes the flag back to this same sample and not the previous
             ' one.
-            DisableCheckBox.Checked = CBool(learnedimages(currentDigit)(currentImageIndex).packedimage.ignore)
+            DisableCheckBox.Checked = learnedimages(currentDigit)(currentImageIndex).packedimage.ignore
             ButtonDel.Enabled = True
         Else
             PreviewLearnedImage.BackgroundImage = Nothing
