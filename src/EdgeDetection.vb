@@ -47,11 +47,11 @@ Module EdgeDetection
         For i = 1 To b.Height - 1
             For j = 1 To l - 6
                 ' Each neighbour is the same channel in a nearby pixel: ±3 moves one pixel
-                ' sideways and ±stride moves one row. tr is one row up and one pixel right; br is
+                ' sideways and ±stride moves one row. tr is one row up and one pixel right; bl is
                 ' one row down and one pixel left.
                 Dim tr As Integer = i2 - ScanLineLength + 3
-                Dim br As Integer = i2 + ScanLineLength - 3
-                Dim bl As Integer = i2 + ScanLineLength + 3
+                Dim bl As Integer = i2 + ScanLineLength - 3
+                Dim br As Integer = i2 + ScanLineLength + 3
                 Dim tl As Integer = i2 - ScanLineLength - 3
                 Dim t As Integer = i2 - ScanLineLength
                 Dim bt As Integer = i2 + ScanLineLength
@@ -69,8 +69,8 @@ Module EdgeDetection
                    And l1 <= prime.Length - 1 And l1 >= 0 _
                    And i1 < bytes.Length Then
                     ' Calculate the val as the max diff between opposite neighbors
-                    delta = Math.Abs(CInt(prime(tr)) - prime(br))
-                    maxPix = Math.Abs(CInt(prime(bl)) - prime(tl))
+                    delta = Math.Abs(CInt(prime(tr)) - prime(bl))
+                    maxPix = Math.Abs(CInt(prime(br)) - prime(tl))
 
                     If maxPix > delta Then delta = maxPix
                     maxPix = Math.Abs(CInt(prime(t)) - prime(bt))
@@ -139,8 +139,8 @@ Module EdgeDetection
             For j = 1 To l - 6
 
                 Dim tr As Integer = i2 - ScanLineLength + 3
-                Dim br As Integer = i2 + ScanLineLength - 3
-                Dim bl As Integer = i2 + ScanLineLength + 3
+                Dim bl As Integer = i2 + ScanLineLength - 3
+                Dim br As Integer = i2 + ScanLineLength + 3
                 Dim tl As Integer = i2 - ScanLineLength - 3
                 Dim t As Integer = i2 - ScanLineLength
                 Dim bt As Integer = i2 + ScanLineLength
@@ -157,8 +157,8 @@ Module EdgeDetection
                    And l1 <= prime.Length - 1 And l1 >= 0 _
                    And i1 < bytes.Length Then
 
-                    delta = Math.Abs(CInt(prime(tr)) - prime(br))
-                    maxPix = Math.Abs(CInt(prime(bl)) - prime(tl))
+                    delta = Math.Abs(CInt(prime(tr)) - prime(bl))
+                    maxPix = Math.Abs(CInt(prime(br)) - prime(tl))
 
                     If maxPix > delta Then delta = maxPix
                     maxPix = Math.Abs(CInt(prime(t)) - prime(bt))
@@ -218,8 +218,8 @@ Module EdgeDetection
             For j = 1 To l - 6
 
                 Dim tr As Integer = i2 - ScanLineLength + 3
-                Dim br As Integer = i2 + ScanLineLength - 3
-                Dim bl As Integer = i2 + ScanLineLength + 3
+                Dim bl As Integer = i2 + ScanLineLength - 3
+                Dim br As Integer = i2 + ScanLineLength + 3
                 Dim tl As Integer = i2 - ScanLineLength - 3
                 Dim t As Integer = i2 - ScanLineLength
                 Dim bt As Integer = i2 + ScanLineLength
