@@ -81,14 +81,14 @@ Public Module GridInterpretation
     ''' <summary>
     ''' Reads the sign between two vertically adjacent cells. Rows more than half black are skipped
     ''' as grid lines. In each remaining row, the first pixel darker than the row's leftmost pixel
-    ''' is found. The first such row sets y0 and every later one overwrites y1, so y1 ends as the
-    ''' bottom-most hit. Despite the names, both hold x positions.
+    ''' is found. The first such row sets x0 and every later one overwrites x1, so x1 ends as the
+    ''' bottom-most hit.
     ''' </summary>
     Public Function FindGTLTVertical(ByRef image As Bitmap) As String
-        Dim hist As Double
+        Dim firstLuminance As Double
         Dim count As Integer
-        Dim y0 As Integer = 99
-        Dim y1 As Integer = 99
+        Dim x0 As Integer = 99
+        Dim x1 As Integer = 99
         'for each row, calculate the histogram
         Dim rowDone(image.Height - 1) As Boolean
         For y = 0 To image.Height - 1
@@ -106,15 +106,15 @@ Public Module GridInterpretation
         For y = 0 To image.Height - 1
             If rowDone(y) = False Then
 
-                hist = getLuminance(image, 0, y)
+                firstLuminance = getLuminance(image, 0, y)
                 'look for the first pixel that is less luminant
                 For x = 1 To image.Width - 1
-                    If getLuminance(image, x, y) < hist Then
-                        If y0 = 99 Then
-                            y0 = x
+                    If getLuminance(image, x, y) < firstLuminance Then
+                        If x0 = 99 Then
+                            x0 = x
                             Exit For
                         Else
-                            y1 = x
+                            x1 = x
                             Exit For
                         End If
 
@@ -124,15 +124,15 @@ Public Module GridInterpretation
         Next
 
         ' Empty when fewer than two rows hit a dark pixel or both hit at the same column.
-        If (y0 = 99 Or y1 = 99 Or y0 = y1) Then
+        If (x0 = 99 Or x1 = 99 Or x0 = x1) Then
             Return ""
         End If
 
         ' If the top stroke starts further left than the bottom one, the arms spread at the top
         ' and meet at the bottom, which is a "V".
-        If y0 < y1 Then
+        If x0 < x1 Then
             Return "V"
-        ElseIf y0 > y1 Then
+        ElseIf x0 > x1 Then
             Return "^"
         End If
         Return ""
@@ -143,7 +143,7 @@ Public Module GridInterpretation
     ''' the first dark rows of the left-most and right-most remaining columns that contain one.
     ''' </summary>
     Public Function FindGTLTHorizontal(ByRef image As Bitmap) As String
-        Dim hist As Double
+        Dim firstLuminance As Double
         Dim count As Integer
         Dim y0 As Integer = 99
         Dim y1 As Integer = 99
@@ -163,10 +163,10 @@ Public Module GridInterpretation
         Next
         For x = 0 To image.Width - 1
             If colDone(x) = False Then
-                hist = getLuminance(image, x, 0)
+                firstLuminance = getLuminance(image, x, 0)
                 'look for the first pixel that is less luminant
                 For y = 1 To image.Height - 1
-                    If getLuminance(image, x, y) < hist Then
+                    If getLuminance(image, x, y) < firstLuminance Then
                         If y0 = 99 Then
                             y0 = y
                             Exit For
