@@ -62,7 +62,7 @@ Public Module SimpleOCR
     Public Function findGlyphRectangle(ByRef thisImage As Bitmap, ByRef inputRect As Rectangle, Optional ByVal tightX As Boolean = True, Optional ByVal tightY As Boolean = False) As Rectangle
         Dim seek_stage As Boolean
         Dim seek_stage_valid As Boolean
-        Dim blank As Integer
+        Dim blackCount As Integer
         Dim leftExtent, rightExtent As Integer
         Dim topExtent, bottomExtent As Integer
         Dim centreX As Integer
@@ -77,23 +77,23 @@ Public Module SimpleOCR
         dy = inputRect.Height * 0.1
         'find top
         'this is the most common place to expect a number
-        blank = 0
+        blackCount = 0
         ' Counts black pixels inside a 10% inset, which keeps the cell's grid lines out of the
         ' count. It stops counting once past 10; a cell with fewer than 10 is reported as empty.
         For x = inputRect.Left + dx To inputRect.Right - dx
             For y = inputRect.Top + dy To inputRect.Bottom - dy
                 If IsBlack(thisImage, x, y) Then
-                    blank += 1
-                    If blank > 10 Then
+                    blackCount += 1
+                    If blackCount > 10 Then
                         Exit For
                     End If
                 End If
             Next
-            If blank > 10 Then
+            If blackCount > 10 Then
                 Exit For
             End If
         Next
-        If blank < 10 Then
+        If blackCount < 10 Then
             ' Returns an empty Rectangle of width 0, which doSimpleOCR treats as an empty cell.
             Return Nothing
         End If
