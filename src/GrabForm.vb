@@ -269,7 +269,7 @@ Public Class GrabForm
     ''' <summary>
     ''' Only file drops are accepted; any other data shows the no-drop cursor.
     ''' </summary>
-    Private Sub Update_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
+    Private Sub GrabForm_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             e.Effect = DragDropEffects.Copy
         Else
@@ -338,7 +338,7 @@ Public Class GrabForm
         End If
     End Sub
 
-    Private Sub GrabImage_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub GrabForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' Set programme title.
         Dim newTitle As String

@@ -345,7 +345,7 @@ Partial Public Class ImagePanner
     ''' <summary>
     ''' With no image this returns early and leaves the cursor as it is.
     ''' </summary>
-    Private Sub ImageViewer_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
+    Private Sub ImagePanner_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         '
         ' Used to determine the end of clipping. Detects
         ' when the user moves the mouse up
