@@ -190,7 +190,6 @@ Public Module SimpleOCR
         Dim minPos As Integer
         Dim i As Integer
         Dim thisRatio As Integer
-        Dim minRatio As Integer
         Dim allRatios As RatioWH
         Dim thisChar As simpleChar
         With thisChar
@@ -215,7 +214,6 @@ Public Module SimpleOCR
                     ' Index 0 holds digit 1, so a match at index i is digit i + 1.
                     minPos = i + 1
                     minScore = scores(i)
-                    minRatio = scores(i)
                 End If
             Next
         Else
@@ -225,7 +223,6 @@ Public Module SimpleOCR
                 If scores(i) < minScore Then
                     minPos = i + 1
                     minScore = scores(i)
-                    minRatio = scores(i)
                 End If
             Next
         End If
@@ -235,7 +232,7 @@ Public Module SimpleOCR
                 .character = minPos
                 ' Confidence carries the winning score itself, so a smaller value means a closer
                 ' match.
-                .confidence = minRatio
+                .confidence = minScore
             End With
         End If
         Return thisChar
