@@ -520,8 +520,8 @@ Public Module SimpleOCR
         'rect has top left and bottom right coordinates
         Dim total, count As Integer
         Dim i As Integer, j As Integer, k As Integer, l As Integer
-        Dim x(9) As Integer
-        Dim y(9) As Integer
+        Dim x(numSlices) As Integer
+        Dim y(numSlices) As Integer
         If bmp Is Nothing Then
             Exit Sub
         End If
@@ -530,15 +530,15 @@ Public Module SimpleOCR
         'then work out zones using this glyph box
         x(0) = rect.Left
         y(0) = rect.Top
-        For i = 1 To 8
-            x(i) = rect.Left + rect.Width / 9 * i
-            y(i) = rect.Top + rect.Height / 9 * i
+        For i = 1 To numSlices - 1
+            x(i) = rect.Left + rect.Width / numSlices * i
+            y(i) = rect.Top + rect.Height / numSlices * i
         Next
-        x(9) = rect.Left + rect.Width - 1
-        y(9) = rect.Top + rect.Height - 1
+        x(numSlices) = rect.Left + rect.Width - 1
+        y(numSlices) = rect.Top + rect.Height - 1
 
-        For j = 0 To 8
-            For i = 0 To 8
+        For j = 0 To numSlices - 1
+            For i = 0 To numSlices - 1
                 total = 0
                 count = 0
                 zon(i, j) = 0
