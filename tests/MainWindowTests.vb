@@ -1,5 +1,5 @@
 ''' <summary>
-''' The main window's start, picture and options jobs.
+''' The main window's start, picture and options.
 ''' </summary>
 Public Class MainWindowTests
     Implements IDisposable
